@@ -1,9 +1,16 @@
+Imports Newtonsoft.Json
+
+''' <summary>
+''' JSON shape of one exported employee. Keys come from the JsonProperty attributes, so renaming a
+''' property keeps the payload, but changing an attribute changes it.
+''' </summary>
 Partial Public Class ColaboradorModel
 	Inherits NotificacaoModel
     ''' <summary>
     ''' Employee registration record. ValidaDados checks only the fields it names; IdDormeFen,
     ''' UltimoEnvio, OrigemExportacao and the flags are not passed to it.
     ''' </summary>
+    <JsonProperty("IdDormeFen")>
     Public Property IdDormeFen As [String]
         Get
             Return m_IdDormeFen
@@ -16,6 +23,7 @@ Partial Public Class ColaboradorModel
     ''' <summary>
     ''' UltimoEnvio is kept as text, so assigning it does no date parsing or range check.
     ''' </summary>
+    <JsonProperty("UltimoEnvio")>
     Public Property UltimoEnvio As [String]
         Get
             Return m_UltimoEnvio
@@ -25,6 +33,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_UltimoEnvio As [String]
+    <JsonProperty("OrigemExportacao")>
     Public Property OrigemExportacao As EOrigemServico
         Get
             Return m_OrigemExportacao
@@ -38,6 +47,7 @@ Partial Public Class ColaboradorModel
     ''' Both consent flags default to False, so an instance that never sets them reads as not
     ''' accepted. ValidaDados checks neither flag.
     ''' </summary>
+    <JsonProperty("AceitouTermoPrivacidade")>
     Public Property AceitouTermoPrivacidade As [Boolean]
         Get
             Return m_AceitouTermoPrivacidade
@@ -47,6 +57,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_AceitouTermoPrivacidade As [Boolean]
+    <JsonProperty("AceitouTermoConsultaSCR")>
     Public Property AceitouTermoConsultaSCR As [Boolean]
         Get
             Return m_AceitouTermoConsultaSCR
@@ -60,6 +71,7 @@ Partial Public Class ColaboradorModel
     ''' CodPessoa is Int32 here but Int64 in InformeParcelaModel and InformeNotificacaoModel. A code
     ''' above 2,147,483,647 cannot be copied into this property without overflow.
     ''' </summary>
+    <JsonProperty("CodPessoa")>
     Public Property CodPessoa As Int32
         Get
             Return m_CodPessoa
@@ -69,6 +81,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_CodPessoa As [Int32]
+    <JsonProperty("CodEmpresa")>
     Public Property CodEmpresa As [String]
         Get
             Return m_CodEmpresa
@@ -78,6 +91,11 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_CodEmpresa As [String]
+    ''' <summary>
+    ''' Serialized as "Empresa", not "NomeEmpresa". The same holds for NomeFilial ("Filial") and
+    ''' NomeTipoPessoa ("TipoPessoa").
+    ''' </summary>
+    <JsonProperty("Empresa")>
     Public Property NomeEmpresa As [String]
         Get
             Return m_NomeEmpresa
@@ -91,6 +109,7 @@ Partial Public Class ColaboradorModel
     ''' CodFilial and NroMatricula are Int32 with no nullable form, so an unset value reads as 0 and
     ''' cannot be told apart from a real 0.
     ''' </summary>
+    <JsonProperty("CodFilial")>
     Public Property CodFilial As Int32
         Get
             Return m_CodFilial
@@ -100,6 +119,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_CodFilial As [Int32]
+    <JsonProperty("Filial")>
     Public Property NomeFilial As [String]
         Get
             Return m_NomeFilial
@@ -113,6 +133,7 @@ Partial Public Class ColaboradorModel
     ''' Holds the paying branch CNPJ, the value FilialPagadoraModel exposes as CNPJFilial.
     ''' ValidaDados passes it with the label "CNPJ".
     ''' </summary>
+    <JsonProperty("CNPJFilialPagadora")>
     Public Property CNPJFilialPagadora As [String]
         Get
             Return m_CNPJFilialPagadora
@@ -122,6 +143,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_CNPJFilialPagadora As [String]
+    <JsonProperty("NroMatricula")>
     Public Property NroMatricula As Int32
         Get
             Return m_NroMatricula
@@ -131,6 +153,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_NroMatricula As [Int32]
+    <JsonProperty("Nome")>
     Public Property Nome As [String]
         Get
             Return m_Nome
@@ -140,6 +163,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_Nome As [String]
+    <JsonProperty("CodTipoPessoa")>
     Public Property CodTipoPessoa As [String]
         Get
             Return m_CodTipoPessoa
@@ -149,6 +173,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_CodTipoPessoa As [String]
+    <JsonProperty("TipoPessoa")>
     Public Property NomeTipoPessoa As [String]
         Get
             Return m_NomeTipoPessoa
@@ -158,6 +183,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_NomeTipoPessoa As [String]
+    <JsonProperty("CodSituacao")>
     Public Property CodSituacao As [String]
         Get
             Return m_CodSituacao
@@ -167,6 +193,11 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_CodSituacao As [String]
+    ''' <summary>
+    ''' Not read from a column. BuscaTodos sets it after loading all rows, and it stays False unless
+    ''' this person supervises someone.
+    ''' </summary>
+    <JsonProperty("Gestor")>
     Public Property Gestor As [Boolean]
         Get
             Return m_Gestor
@@ -176,6 +207,11 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_Gestor As [Boolean]
+    ''' <summary>
+    ''' Set only from the payroll-item lookup in BuscaTodos. It stays False when that lookup is
+    ''' skipped or finds nothing.
+    ''' </summary>
+    <JsonProperty("PossuiOutroConsignado")>
     Public Property PossuiOutroConsignado As [Boolean]
         Get
             Return m_PossuiOutroConsignado
@@ -185,6 +221,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_PossuiOutroConsignado As [Boolean]
+    <JsonProperty("CPF")>
     Public Property CPF As [String]
         Get
             Return m_CPF
@@ -197,7 +234,10 @@ Partial Public Class ColaboradorModel
     ''' <summary>
     ''' The dates here are nullable, so Nothing marks a missing value. Salario is different: it
     ''' reads as 0 when never set.
+    ''' Nullable so a missing date serializes as null instead of the Date default. RGDataEmissao and
+    ''' DataAdmissao follow the same rule.
     ''' </summary>
+    <JsonProperty("DataNascimento")>
     Public Property DataNascimento As Nullable(Of DateTime)
         Get
             Return m_DataNascimento
@@ -207,6 +247,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_DataNascimento As Nullable(Of DateTime)
+    <JsonProperty("CodSexo")>
     Public Property CodSexo As [String]
         Get
             Return m_CodSexo
@@ -216,6 +257,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_CodSexo As [String]
+    <JsonProperty("CodEstadoCivil")>
     Public Property CodEstadoCivil As [String]
         Get
             Return m_CodEstadoCivil
@@ -229,6 +271,7 @@ Partial Public Class ColaboradorModel
     ''' CodEstadoCivilRAIS, CodNacionalidade and EndComplemento are not passed to ValidaDados. Only
     ''' CodEstadoCivil and Nacionalidade are checked from this group.
     ''' </summary>
+    <JsonProperty("CodEstadoCivilRAIS")>
     Public Property CodEstadoCivilRAIS As [String]
         Get
             Return m_CodEstadoCivilRAIS
@@ -238,6 +281,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_CodEstadoCivilRAIS As [String]
+    <JsonProperty("CodNacionalidade")>
     Public Property CodNacionalidade As [String]
         Get
             Return m_CodNacionalidade
@@ -247,6 +291,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_CodNacionalidade As [String]
+    <JsonProperty("Nacionalidade")>
     Public Property Nacionalidade As [String]
         Get
             Return m_Nacionalidade
@@ -256,6 +301,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_Nacionalidade As [String]
+    <JsonProperty("NomeMae")>
     Public Property NomeMae As [String]
         Get
             Return m_NomeMae
@@ -265,6 +311,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_NomeMae As [String]
+    <JsonProperty("RG")>
     Public Property RG As [String]
         Get
             Return m_RG
@@ -274,6 +321,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_RG As [String]
+    <JsonProperty("RGOrgaoEmissor")>
     Public Property RGOrgaoEmissor As [String]
         Get
             Return m_RGOrgaoEmissor
@@ -283,6 +331,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_RGOrgaoEmissor As [String]
+    <JsonProperty("RGDataEmissao")>
     Public Property RGDataEmissao As Nullable(Of DateTime)
         Get
             Return m_RGDataEmissao
@@ -292,6 +341,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_RGDataEmissao As Nullable(Of DateTime)
+    <JsonProperty("RGEstado")>
     Public Property RGEstado As [String]
         Get
             Return m_RGEstado
@@ -301,6 +351,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_RGEstado As [String]
+    <JsonProperty("EndCEP")>
     Public Property EndCEP As [String]
         Get
             Return m_EndCEP
@@ -310,6 +361,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_EndCEP As [String]
+    <JsonProperty("EndRua")>
     Public Property EndRua As [String]
         Get
             Return m_EndRua
@@ -319,6 +371,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_EndRua As [String]
+    <JsonProperty("EndNumero")>
     Public Property EndNumero As [String]
         Get
             Return m_EndNumero
@@ -328,6 +381,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_EndNumero As [String]
+    <JsonProperty("EndComplemento")>
     Public Property EndComplemento As [String]
         Get
             Return m_EndComplemento
@@ -337,6 +391,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_EndComplemento As [String]
+    <JsonProperty("EndBairro")>
     Public Property EndBairro As [String]
         Get
             Return m_EndBairro
@@ -346,6 +401,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_EndBairro As [String]
+    <JsonProperty("EndCodMunicipioIBGE")>
     Public Property EndCodMunicipioIBGE As [String]
         Get
             Return m_EndCodMunicipioIBGE
@@ -355,6 +411,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_EndCodMunicipioIBGE As [String]
+    <JsonProperty("DataAdmissao")>
     Public Property DataAdmissao As Nullable(Of DateTime)
         Get
             Return m_DataAdmissao
@@ -364,6 +421,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_DataAdmissao As Nullable(Of DateTime)
+    <JsonProperty("CodCargo")>
     Public Property CodCargo As [String]
         Get
             Return m_CodCargo
@@ -373,6 +431,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_CodCargo As [String]
+    <JsonProperty("Cargo")>
     Public Property Cargo As [String]
         Get
             Return m_Cargo
@@ -386,6 +445,7 @@ Partial Public Class ColaboradorModel
     ''' Decimal is not nullable, so an absent salary arrives as 0. ValidaPropriedadeDecimal then
     ''' receives 0, never Nothing.
     ''' </summary>
+    <JsonProperty("Salario")>
     Public Property Salario As [Decimal]
         Get
             Return m_Salario
@@ -395,6 +455,7 @@ Partial Public Class ColaboradorModel
         End Set
     End Property
     Private m_Salario As [Decimal]
+    <JsonProperty("Email")>
     Public Property Email As [String]
         Get
             Return m_Email

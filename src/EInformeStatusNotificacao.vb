@@ -1,7 +1,9 @@
 ''' <summary>
-''' Explicit values 1 to 7 keep the codes stable if members are reordered.
+''' Comunicado is 0, the default before any outcome. Explicit values 1 to 7 keep the outcome codes
+''' stable if members are reordered.
 ''' </summary>
 Public Enum EInformeStatusNotificacao
+    Comunicado = 0
     descontado = 1
     naoPagouSalario = 2
     desligado = 3

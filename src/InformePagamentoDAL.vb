@@ -226,14 +226,14 @@ Public Class InformePagamentoDAL
                 item.DataVencimento = Helpers.GetDBValue(RS.Fields("ipdDataVencimento"))
                 ' A null discount status leaves StatusDesconto at its default.
                 If Not IsDBNull(RS.Fields("ipdStatusDesconto").Value) Then
-                    item.StatusDesconto = Helpers.GetDBValue(RS.Fields("ipdStatusDesconto"))
+                    item.StatusDesconto = CInt(Helpers.GetDBValue(RS.Fields("ipdStatusDesconto")))
                 End If
                 item.ValorIncluidoNaFolha = String.Format("{0:#,##0.00}", Helpers.GetDBValue(RS.Fields("ipdValorIncluidoNaFolha")))
                 ' Pending is true only when a notification row exists and its sent flag is not 1.
                 ' No notification row counts as not pending.
                 item.PendenteRepasseDormeFen = IIf(IsDBNull(RS.Fields("ipnEnviado").Value) OrElse Helpers.GetDBValue(RS.Fields("ipnEnviado")) = 1, False, True)
                 If Not IsDBNull(RS.Fields("ipnStatus").Value) Then
-                    item.StatusNotificacaoRepasse = Helpers.GetDBValue(RS.Fields("ipnStatus"))
+                    item.StatusNotificacaoRepasse = CInt(Helpers.GetDBValue(RS.Fields("ipnStatus")))
                 End If
                 ListaRegistro.Add(item)
                 RS.MoveNext()
