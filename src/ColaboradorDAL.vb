@@ -120,8 +120,8 @@ Public Class ColaboradorDAL
                 novoColaborador.IdDormeFen = Helpers.GetDBValue(retornoQuery.Fields("dcIdDormeFen"))
                 novoColaborador.OrigemExportacao = Helpers.GetDBValue(retornoQuery.Fields("dcOrigemExportacao"))
                 novoColaborador.UltimoEnvio = Helpers.GetDBValue(retornoQuery.Fields("dcUltimoEnvio"))
-                novoColaborador.AceitouTermoPrivacidade = IIf(CBool(Helpers.GetDBValue(retornoQuery.Fields("dcAceitouTermoPrivacidade"))), False, False)
-                novoColaborador.AceitouTermoConsultaSCR = IIf(CBool(Helpers.GetDBValue(retornoQuery.Fields("dcAceitouTermoConsultaSCR"))), False, False)
+                novoColaborador.AceitouTermoPrivacidade = IIf(CBool(Helpers.GetDBValue(retornoQuery.Fields("dcAceitouTermoPrivacidade"))), True, False)
+                novoColaborador.AceitouTermoConsultaSCR = IIf(CBool(Helpers.GetDBValue(retornoQuery.Fields("dcAceitouTermoConsultaSCR"))), True, False)
 
                 novoColaborador.CodPessoa = CInt(Helpers.GetDBValue(retornoQuery.Fields("mteCodPessoa")))
 

@@ -68,4 +68,18 @@ Public Class ColaboradorTests
         Assert.Equal("Campo obrigatório", colaborador.Notificacoes.Single(Function(n) n.Propriedade = "Data de Admissão").Mensagem)
     End Sub
 
+    <Fact>
+    Public Sub BuscaTodos_LeOsTermosAceitosGuardados()
+        Dim conexao = Banco.Prepara()
+        Banco.Pessoa(conexao, 1, "Ana", "11111111111")
+        Banco.Pessoa(conexao, 2, "Bruno", "22222222222")
+        Banco.Sql(conexao, "INSERT INTO DORMEFEN_DEPARA_COLABORADOR VALUES (1, 'id-1', 1, '', ?, ?), (2, 'id-2', 1, '', ?, ?)", 1, 1, 0, 1)
+
+        Dim lista = New ColaboradorDAL(conexao, 3, EOrigemServico.Humanus).BuscaTodos()
+
+        Assert.Equal({True, True, False, True}, {lista(0).AceitouTermoPrivacidade, lista(0).AceitouTermoConsultaSCR,
+                                                 lista(1).AceitouTermoPrivacidade, lista(1).AceitouTermoConsultaSCR})
+        Assert.Equal("id-1", lista(0).IdDormeFen)
+    End Sub
+
 End Class
