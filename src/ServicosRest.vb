@@ -12,7 +12,11 @@ Imports Newtonsoft.Json.Linq
 ''' </summary>
 Public Class ServicosRest
 
-    Const _apiURL As String = "https://api.linxpayhub.com.br/parceiro-consiga/v1/api/externo"
+    Const _apiURLPadrao As String = "https://api.linxpayhub.com.br/parceiro-consiga/v1/api/externo"
+    ''' <summary>
+    ''' The environment variable DORMEFEN_API_URL, when set, replaces the default base address.
+    ''' </summary>
+    Private ReadOnly _apiURL As String = If(Environment.GetEnvironmentVariable("DORMEFEN_API_URL"), _apiURLPadrao)
     Const _apiCompanyChannel = "MITADEX"
     Const _apiVersion = "1"
 
