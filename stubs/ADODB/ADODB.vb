@@ -18,23 +18,12 @@ Namespace ADODB
 
     Public Class Connection
         Private _conexao As MySqlConnection
-        Public Property ConnectionString As String
-
-        ''' <summary>
-        ''' 0 closed, 1 open, as in ADO.
-        ''' </summary>
-        Public ReadOnly Property State As Integer
-            Get
-                Return If(_conexao IsNot Nothing AndAlso _conexao.State = System.Data.ConnectionState.Open, 1, 0)
-            End Get
-        End Property
 
         ''' <summary>
         ''' Takes a MySqlConnector connection string.
         ''' </summary>
-        Public Sub Open(Optional ConnectionString As String = "")
-            If ConnectionString <> "" Then Me.ConnectionString = ConnectionString
-            _conexao = New MySqlConnection(Me.ConnectionString)
+        Public Sub Open(ConnectionString As String)
+            _conexao = New MySqlConnection(ConnectionString)
             _conexao.Open()
         End Sub
 

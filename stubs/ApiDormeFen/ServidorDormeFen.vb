@@ -42,10 +42,6 @@ Public Class ServidorDormeFen
         Task.Run(AddressOf Atende)
     End Sub
 
-    Public Sub Para()
-        _listener.Stop()
-    End Sub
-
     Private Async Function Atende() As Task
         While _listener.IsListening
             Dim contexto As HttpListenerContext
