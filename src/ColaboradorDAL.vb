@@ -187,6 +187,7 @@ Public Class ColaboradorDAL
                         HAVING pfuCodPessoaSuperv IN ({0})", String.Join(",", lista.Select(Function(x) x.CodPessoa.ToString).ToArray))
                 ' The statement grows with the number of employees loaded, because every CodPessoa
                 ' is listed in the HAVING clause.
+                retornoQuery.Close
                 retornoQuery = _DBConexao.Execute(sql)
 
                 While Not retornoQuery.EOF
@@ -217,6 +218,7 @@ Public Class ColaboradorDAL
                             WHERE finDataCompet = {0}
                                 AND finCodigoRubrica IN ({1})
                                 AND finCodPessoa IN ({2})", dataCompet, String.Join(",", listaRubricasSplit), String.Join(",", lista.Select(Function(x) x.CodPessoa.ToString).ToArray))
+                    retornoQuery.Close
                     retornoQuery = _DBConexao.Execute(sql)
 
                     While Not retornoQuery.EOF

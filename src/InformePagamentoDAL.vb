@@ -336,9 +336,10 @@ Public Class InformePagamentoDAL
 
             RS = _DBConexao.Execute(SQL)
             ' When several branches share the CNPJ, the first row's company is used.
-            Dim CodEmpresa As String = Helpers.GetDBValue(RS.Fields("filCodEmpresa"))
-            ' An empty company code becomes an error naming the CNPJ, so SalvaInforme never writes
-            ' a header without a company.
+            Dim CodEmpresa As String = ""
+            If Not RS.EOF Then CodEmpresa = Helpers.GetDBValue(RS.Fields("filCodEmpresa"))
+            ' No branch or an empty company code becomes an error naming the CNPJ, so SalvaInforme
+            ' never writes a header without a company.
             If String.IsNullOrEmpty(CodEmpresa) Then
                 Throw New Exception(String.Format("Nenhuma Empresa encontrada para o CNPJ informado: {0}", CNPJ))
             End If
@@ -384,6 +385,7 @@ Public Class InformePagamentoDAL
                 strSQL = "SELECT pfiCodPessoa" & strJoin
             End If
 
+            RS.Close()
             RS = _DBConexao.Execute(strSQL)
 
             ' Returning 0 tells SalvaInforme to skip this installment.

@@ -42,7 +42,7 @@ Public Class NotificacaoModel
 
     Public Function ValidaPropriedadeDecimal(valor As Decimal, nomePropriedade As String) As Boolean
 
-        If (valor < 1 Or (String.IsNullOrWhiteSpace(nomePropriedade))) Then
+        If (valor <= 0 Or (String.IsNullOrWhiteSpace(nomePropriedade))) Then
             Notificacoes.Add(New NotificacaoModel(nomePropriedade, "Valor deve ser maior que 0"))
             Return False
         End If

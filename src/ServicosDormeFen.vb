@@ -150,9 +150,10 @@ Public Class ServicosDormeFen
                 If retorno.Retorno.Informe.Parcela.PageSize < retorno.Retorno.Informe.Parcela.TotalItens Then
                     ' Há mais páginas?
                     If retorno.Retorno.Informe.Parcela.CurrentPage < retorno.Retorno.Informe.Parcela.TotalPages Then
-                        ' Each later page saves itself inside this call. Its result is not merged,
-                        ' so the caller gets only the first page's retorno and errors.
-                        Await InformePagamentoConsulta(CNPJ, MesReferencia, AnoReferencia, PageSize, pageNumber + 1)
+                        ' Each later page saves itself inside this call. When one fails, the caller
+                        ' gets its retorno and errors in place of the first page's.
+                        Dim proximaPagina = Await InformePagamentoConsulta(CNPJ, MesReferencia, AnoReferencia, PageSize, pageNumber + 1)
+                        If Not proximaPagina.Sucesso Then retorno = proximaPagina
                     End If
                 End If
             End If
@@ -178,12 +179,14 @@ Public Class ServicosDormeFen
 
             Dim NotificacoesDescontadasParcialmentesTodas = (From x In Notificacoes
                                                              Where x.StatusDesconto = EInformeStatusDesconto.DescontadoParcial).ToList
-            ' With no not-deducted items, nothing is posted or confirmed, and the fresh retorno is
-            ' returned.
+            ' Partly deducted items are posted with the not-deducted ones.
+            NotificacoesNaoDescontadosTodas.AddRange(NotificacoesDescontadasParcialmentesTodas)
+            ' With no not-deducted or partly deducted items, nothing is posted or confirmed, and the
+            ' fresh retorno is returned.
             If NotificacoesNaoDescontadosTodas.Count > 0 Then
                 Dim NotificacoesNaoDescontados = New With {.parcelas = ModelParaDTO.ConversorInformeNotificacao(NotificacoesNaoDescontadosTodas)}
-                ' Every not-deducted item is posted under the lot of the first one, so the list is
-                ' expected to hold a single lot.
+                ' Every posted item goes under the lot of the first one, so the list is expected to
+                ' hold a single lot.
                 retorno = Await _servico.Post(Of DormeFenResponseDTO)($"informe-pagamento/{NotificacoesNaoDescontadosTodas.FirstOrDefault.IdLote}", NotificacoesNaoDescontados)
                 If retorno.Sucesso Then
                     'Atualiza os registros já confirmados

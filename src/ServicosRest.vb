@@ -63,14 +63,15 @@ Public Class ServicosRest
     End Sub
 
     ''' <summary>
-    ''' An empty body gives an empty dictionary. "message" goes under "Erro", and each item of
-    ''' "errors" under "Erro-1", "Erro-2", and so on. A body that is not a JSON object makes
-    ''' JObject.Parse throw, which ends in the caller's catch.
+    ''' An empty body, or JSON that is not an object (such as a list), gives an empty dictionary.
+    ''' "message" goes under "Erro", and each item of "errors" under "Erro-1", "Erro-2", and so on.
+    ''' A body that is not JSON makes the parse throw, which ends in the caller's catch.
     ''' </summary>
     Private Function AddErrosAPI(jsonResult As String, statusCode As Boolean) As Dictionary(Of String, String)
         Dim _result As New Dictionary(Of String, String)
 
         If String.IsNullOrEmpty(jsonResult) Then Return _result
+        If JToken.Parse(jsonResult).Type <> JTokenType.Object Then Return _result
 
         Dim jErros = JObject.Parse(jsonResult)("errors")
         Dim jMsg = JObject.Parse(jsonResult)("message")

@@ -31,7 +31,8 @@ Public Class UtilDAL
                 parametros = {nroSequencial, codEmpresa, codFilial}
         End Select
         Dim RS As Recordset = cmd.Execute(, parametros)
-        If RS.EOF Then Return ""
-        Return CStr(Helpers.GetDBValue(RS.Fields("Conteudo")))
+        Dim conteudo As String = If(RS.EOF, "", CStr(Helpers.GetDBValue(RS.Fields("Conteudo"))))
+        RS.Close()
+        Return conteudo
     End Function
 End Class

@@ -19,7 +19,8 @@ Public Module Api
             File.WriteAllLines(arquivo, {
                 $"{Banco.CNPJ};11111111111;C1;P1;1000.50;2026-12-10", $"{Banco.CNPJ};22222222222;C2;P2;200.00;2026-12-15",
                 $"{Banco.CNPJ};33333333333;C3;P3;300.00;2026-12-20", $"{Banco.CNPJ};11111111111;C4;P4;150.00;2026-11-10",
-                $"{Banco.CNPJ};22222222222;C5;P5;250.00;2026-11-10", $"{Banco.CNPJ};11111111111;C6;P6;80.00;2026-10-10"})
+                $"{Banco.CNPJ};22222222222;C5;P5;250.00;2026-11-10", $"{Banco.CNPJ};11111111111;C6;P6;80.00;2026-10-10",
+                $"{Banco.CNPJ};33333333333;C7;P7;120.00;2026-11-10"})
             _servidor = New ServidorDormeFen(endereco, arquivo)
             _servidor.Inicia()
             Environment.SetEnvironmentVariable("DORMEFEN_API_URL", endereco)

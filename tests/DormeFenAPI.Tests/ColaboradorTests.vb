@@ -57,7 +57,7 @@ Public Class ColaboradorTests
 
     <Fact>
     Public Sub ValidaDados_ColaboradorSemDadosRecebeUmAvisoPorCampo()
-        Dim colaborador As New ColaboradorModel With {.Nome = "Ana", .Salario = 0.5D, .EndRua = " "}
+        Dim colaborador As New ColaboradorModel With {.Nome = "Ana", .Salario = 0D, .EndRua = " "}
 
         colaborador.ValidaDados()
 

@@ -74,6 +74,9 @@ Public Class ServicosTests
             Dim salvo = New InformePagamentoDAL(conexao, 3).BuscaInforme("1", 202611)
             Assert.Equal({"P1", "P2", "P3"}, salvo.Parcelas.Select(Function(p) p.IdParcela))
             Assert.Equal(1500.5D, salvo.TotalPrevisto)
+            ' P3 stored under another contract: saving page 2 inserts its row again and fails.
+            Banco.Sql(conexao, "UPDATE DORMEFEN_INFORME_DETALHE SET ipdIdContrato = ? WHERE ipdIdParcela = ?", "C9", "P3")
+            Assert.False((Await servico.InformePagamentoConsulta(Banco.CNPJ, 12, 2026, 2)).Sucesso)
         End Using
     End Function
 
@@ -96,28 +99,30 @@ Public Class ServicosTests
     End Function
 
     <Fact>
-    Public Async Function InformePagamentoEnviaNotificacao_EnviaSoAsNaoDescontadasEMarcaEnviadas() As Task
+    Public Async Function InformePagamentoEnviaNotificacao_EnviaAsNaoDescontadasEParciaisEMarcaEnviadas() As Task
         Dim conexao = Banco.Prepara()
         Banco.Pessoa(conexao, 1, "Ana", "11111111111")
         Banco.Pessoa(conexao, 2, "Bruno", "22222222222")
+        Banco.Pessoa(conexao, 3, "Carla", "33333333333")
         Using servico = Api.Servico(conexao)
             Await servico.InformePagamentoConsulta(Banco.CNPJ, 11, 2026)
-            ' The host's payroll: Ana's installment not deducted (dismissed), Bruno's deducted.
-            Banco.Sql(conexao, "UPDATE DORMEFEN_INFORME_DETALHE SET ipdStatusDesconto = IF(ipdIdParcela = ?, ?, ?)",
-                      "P4", CInt(EInformeStatusDesconto.NaoDescontado), CInt(EInformeStatusDesconto.Descontado))
-            Banco.Sql(conexao, "INSERT INTO DORMEFEN_INFORME_NOTIFICA SELECT ipdIdLote, ipdIdParcela, IF(ipdIdParcela = ?, ?, ?), 0 FROM DORMEFEN_INFORME_DETALHE",
-                      "P4", CInt(EInformeStatusNotificacao.desligado), CInt(EInformeStatusNotificacao.descontado))
+            ' The host's payroll: Ana's installment not deducted (dismissed), Bruno's deducted,
+            ' Carla's deducted in part (margin exceeded).
+            Banco.Sql(conexao, "UPDATE DORMEFEN_INFORME_DETALHE SET ipdStatusDesconto = CASE ipdIdParcela WHEN ? THEN ? WHEN ? THEN ? ELSE ? END",
+                      "P4", CInt(EInformeStatusDesconto.NaoDescontado), "P7", CInt(EInformeStatusDesconto.DescontadoParcial), CInt(EInformeStatusDesconto.Descontado))
+            Banco.Sql(conexao, "INSERT INTO DORMEFEN_INFORME_NOTIFICA SELECT ipdIdLote, ipdIdParcela, CASE ipdIdParcela WHEN ? THEN ? WHEN ? THEN ? ELSE ? END, 0 FROM DORMEFEN_INFORME_DETALHE",
+                      "P4", CInt(EInformeStatusNotificacao.desligado), "P7", CInt(EInformeStatusNotificacao.margemExcedida), CInt(EInformeStatusNotificacao.descontado))
             Dim dal As New InformePagamentoDAL(conexao, 3)
             Dim pendentes = dal.BuscarParcelasPendenteRepasseDormeFen("1", 202610)
-            Assert.Equal(2, pendentes.Count)
+            Assert.Equal(3, pendentes.Count)
 
             Dim retorno = Await servico.InformePagamentoEnviaNotificacao(pendentes)
 
             Assert.True(retorno.Sucesso)
             Assert.Empty(dal.BuscarParcelasPendenteRepasseDormeFen("1", 202610))
             Dim informe = (Await servico.InformePagamentoConsulta(Banco.CNPJ, 11, 2026)).Retorno.Informe
-            Assert.Equal({"desligado", "aberta"}, informe.Parcela.ItensParcela.Select(Function(p) p.Status))
-            Assert.Equal({150D, "pendente"}, {CObj(informe.totalNaoDescontado), informe.Status})
+            Assert.Equal({"desligado", "aberta", "margemExcedida"}, informe.Parcela.ItensParcela.Select(Function(p) p.Status))
+            Assert.Equal({270D, "pendente"}, {CObj(informe.totalNaoDescontado), informe.Status})
         End Using
     End Function
 
@@ -127,6 +132,12 @@ Public Class ServicosTests
         Dim rest As New ServicosRest("alvo", "chave")
 
         Dim consulta = Await rest.Get(Of InformePagamentoDataDTO)("informe-pagamento", $"cnpj={Banco.CNPJ}&mesReferencia=12&anoReferencia=2026&pageSize=5&pageNumber=1")
+        Dim lista As New HttpListener
+        lista.Prefixes.Add(Environment.GetEnvironmentVariable("DORMEFEN_API_URL") & "/lista/")
+        lista.Start()
+        Dim atende = lista.GetContextAsync().ContinueWith(Sub(c) c.Result.Response.Close(Text.Encoding.UTF8.GetBytes("[{""id"":""P1""}]"), False))
+        Dim itens = Await rest.Get(Of List(Of ItemParcelaDTO))("lista/parcelas")
+        lista.Close()
         Dim rotaDesconhecida = Await rest.Delete(Of DormeFenResponseDTO)("colaborador/x")
         Dim semChave = Await New ServicosRest("alvo", "").Patch(Of DormeFenResponseDTO)("colaborador/x", New ColaboradorDTO)
         Dim endereco = Environment.GetEnvironmentVariable("DORMEFEN_API_URL")
@@ -136,6 +147,7 @@ Public Class ServicosTests
 
         Assert.True(consulta.Sucesso)
         Assert.Equal(3, consulta.Retorno.Informe.Parcela.TotalItens)
+        Assert.Equal((True, "P1"), (itens.Sucesso, itens.Retorno.Single().Id))
         Assert.Equal((HttpStatusCode.NotFound, "Rota desconhecida."), (rotaDesconhecida.HttpStatusCode, rotaDesconhecida.ListaErros("Erro")))
         Assert.Equal((HttpStatusCode.Unauthorized, False), (semChave.HttpStatusCode, semChave.Sucesso))
         Assert.False(foraDoAr.Sucesso)
