@@ -132,15 +132,15 @@ Public Class ServicosTests
         Dim rest As New ServicosRest("alvo", "chave")
 
         Dim consulta = Await rest.Get(Of InformePagamentoDataDTO)("informe-pagamento", $"cnpj={Banco.CNPJ}&mesReferencia=12&anoReferencia=2026&pageSize=5&pageNumber=1")
+        Dim endereco = Environment.GetEnvironmentVariable("DORMEFEN_API_URL")
         Dim lista As New HttpListener
-        lista.Prefixes.Add(Environment.GetEnvironmentVariable("DORMEFEN_API_URL") & "/lista/")
+        lista.Prefixes.Add(endereco & "/lista/")
         lista.Start()
         Dim atende = lista.GetContextAsync().ContinueWith(Sub(c) c.Result.Response.Close(Text.Encoding.UTF8.GetBytes("[{""id"":""P1""}]"), False))
         Dim itens = Await rest.Get(Of List(Of ItemParcelaDTO))("lista/parcelas")
         lista.Close()
         Dim rotaDesconhecida = Await rest.Delete(Of DormeFenResponseDTO)("colaborador/x")
         Dim semChave = Await New ServicosRest("alvo", "").Patch(Of DormeFenResponseDTO)("colaborador/x", New ColaboradorDTO)
-        Dim endereco = Environment.GetEnvironmentVariable("DORMEFEN_API_URL")
         Environment.SetEnvironmentVariable("DORMEFEN_API_URL", "http://127.0.0.1:1")
         Dim foraDoAr = Await New ServicosRest("alvo", "chave").Post(Of DormeFenResponseDTO)("colaborador", New ColaboradorDTO)
         Environment.SetEnvironmentVariable("DORMEFEN_API_URL", endereco)
