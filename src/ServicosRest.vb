@@ -67,23 +67,24 @@ Public Class ServicosRest
     ''' "message" goes under "Erro", and each item of "errors" under "Erro-1", "Erro-2", and so on.
     ''' A body that is not JSON makes the parse throw, which ends in the caller's catch.
     ''' </summary>
-    Private Function AddErrosAPI(jsonResult As String, statusCode As Boolean) As Dictionary(Of String, String)
+    Private Function AddErrosAPI(jsonResult As String, isSuccessStatusCode As Boolean) As Dictionary(Of String, String)
         Dim _result As New Dictionary(Of String, String)
 
         If String.IsNullOrEmpty(jsonResult) Then Return _result
-        If JToken.Parse(jsonResult).Type <> JTokenType.Object Then Return _result
+        Dim jResult = JToken.Parse(jsonResult)
+        If jResult.Type <> JTokenType.Object Then Return _result
 
-        Dim jErros = JObject.Parse(jsonResult)("errors")
-        Dim jMsg = JObject.Parse(jsonResult)("message")
+        Dim jErros = jResult("errors")
+        Dim jMsg = jResult("message")
 
         Dim index As Integer = 0
         If jMsg IsNot Nothing Then
-            _result.Add("Erro", CStr(JObject.Parse(jsonResult)("message")))
+            _result.Add("Erro", CStr(jMsg))
         End If
         If jErros IsNot Nothing Then
             For Each e In jErros
                 index += 1
-                _result.Add(String.Format("Erro-{0}", index), String.Join(", ", {e.ToString()}))
+                _result.Add(String.Format("Erro-{0}", index), e.ToString())
             Next
         End If
 
@@ -115,8 +116,7 @@ Public Class ServicosRest
             AddHeaders()
 
             ' The action is appended after a slash, so it is given without a leading one.
-            Dim postAsync = _client.PostAsync($"{_apiURL}/{action}", content)
-            Dim response = Await postAsync
+            Dim response = Await _client.PostAsync($"{_apiURL}/{action}", content)
             Dim jsonResult = Await response.Content.ReadAsStringAsync().ConfigureAwait(False)
 
             ' The order matters on failure. If deserializing or parsing errors throws,
@@ -154,8 +154,7 @@ Public Class ServicosRest
 
             AddHeaders()
 
-            Dim putAsync = _client.PutAsync($"{_apiURL}/{action}", content)
-            Dim response = Await putAsync
+            Dim response = Await _client.PutAsync($"{_apiURL}/{action}", content)
             Dim jsonResult = Await response.Content.ReadAsStringAsync().ConfigureAwait(False)
 
             ret.HttpStatusCode = response.StatusCode
@@ -190,8 +189,7 @@ Public Class ServicosRest
 
             ' Unlike Post and Put, this relies on a PatchAsync that takes the URI as a string and
             ' the content.
-            Dim patchAsync = _client.PatchAsync($"{_apiURL}/{action}", content)
-            Dim response = Await patchAsync
+            Dim response = Await _client.PatchAsync($"{_apiURL}/{action}", content)
             Dim jsonResult = Await response.Content.ReadAsStringAsync().ConfigureAwait(False)
 
             ret.HttpStatusCode = response.StatusCode
@@ -221,8 +219,7 @@ Public Class ServicosRest
             ' The query is appended after "?" and is given without one; query "page=1" gives
             ' ".../externo/{action}?page=1". ResponseHeadersRead returns once the headers arrive,
             ' and the body is then read by ReadAsStringAsync.
-            Dim getAsync = _client.GetAsync($"{_apiURL}/{action}?{query}", HttpCompletionOption.ResponseHeadersRead)
-            Dim response = Await getAsync
+            Dim response = Await _client.GetAsync($"{_apiURL}/{action}?{query}", HttpCompletionOption.ResponseHeadersRead)
             Dim jsonResult = Await response.Content.ReadAsStringAsync().ConfigureAwait(False)
 
             ret.HttpStatusCode = response.StatusCode
@@ -250,8 +247,7 @@ Public Class ServicosRest
         Try
             AddHeaders()
             ' No body is sent; any identifiers must already be in the action path.
-            Dim deleteAsync = _client.DeleteAsync($"{_apiURL}/{action}")
-            Dim response = Await deleteAsync
+            Dim response = Await _client.DeleteAsync($"{_apiURL}/{action}")
             Dim jsonResult = Await response.Content.ReadAsStringAsync().ConfigureAwait(False)
 
             ret.HttpStatusCode = response.StatusCode
