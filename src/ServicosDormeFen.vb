@@ -15,11 +15,11 @@ Public Class ServicosDormeFen
             TipoBanco As Short,
             Subscription_Key As String,
             OrigemServico As EOrigemServico)
-        ' Attaching a debugger switches the base address from "beltaro-prd" to "beltaro-hmg", so
+        ' Attaching a debugger switches the company target from "beltaro-prd" to "beltaro-hmg", so
         ' debugging a build never reaches "beltaro-prd".
-        Dim url_servico As String = "beltaro-prd"
+        Dim companyTarget As String = "beltaro-prd"
         If Debugger.IsAttached Then
-            url_servico = "beltaro-hmg"
+            companyTarget = "beltaro-hmg"
         End If
         ' Arguments are checked before ServicosRest is created, so a rejected call leaves nothing
         ' to dispose.
@@ -29,7 +29,7 @@ Public Class ServicosDormeFen
         If String.IsNullOrEmpty(Subscription_Key) Then
             Throw New Exception("Chave de assinatura [Subscription_Key] de acesso à API. É Obrigatório")
         End If
-        _servico = New ServicosRest(url_servico, Subscription_Key)
+        _servico = New ServicosRest(companyTarget, Subscription_Key)
 
         _colaboradorBLL = New ColaboradorBLL(DBConexao, TipoBanco, OrigemServico)
         _informePagamentoBLL = New InformePagamentoBLL(DBConexao, TipoBanco)
