@@ -4,7 +4,7 @@ Imports Newtonsoft.Json
 ''' JSON shape of one exported employee. Keys come from the JsonProperty attributes, so renaming a
 ''' property keeps the payload, but changing an attribute changes it.
 ''' </summary>
-Partial Public Class ColaboradorModel
+Public Class ColaboradorModel
 	Inherits NotificacaoModel
     ''' <summary>
     ''' Employee registration record. ValidaDados checks only the fields it names; IdDormeFen,
