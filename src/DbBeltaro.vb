@@ -33,22 +33,17 @@ Namespace DbBeltaro
     End Class
 
     ''' <summary>
-    ''' Marks sent notices, so BuscarParcelasPendenteRepasseDormeFen no longer returns them.
+    ''' Marks sent notices through InformePagamentoDAL.
     ''' </summary>
     Public Class InformeNotificacaoBLL
-        Private ReadOnly _DBConexao As Connection
+        Private ReadOnly _informePagamentoDAL As InformePagamentoDAL
 
         Public Sub New(DBConexao As Connection, TipoBanco As Int16)
-            _DBConexao = DBConexao
+            _informePagamentoDAL = New InformePagamentoDAL(DBConexao, TipoBanco)
         End Sub
 
         Public Sub ConfirmaEnvio(notificacoes As List(Of InformeNotificacaoModel))
-            Dim cmd As New Command With {
-                .ActiveConnection = _DBConexao,
-                .CommandText = "UPDATE DORMEFEN_INFORME_NOTIFICA SET ipnEnviado = 1 WHERE ipnIdLote = ? AND ipnIdParcela = ?"}
-            For Each notificacao In notificacoes
-                cmd.Execute(, New Object() {notificacao.IdLote, notificacao.IdParcela})
-            Next
+            _informePagamentoDAL.ConfirmaEnvio(notificacoes)
         End Sub
     End Class
 

@@ -304,6 +304,18 @@ Public Class InformePagamentoDAL
     End Function
 
     ''' <summary>
+    ''' Marks the notices as sent, so BuscarParcelasPendenteRepasseDormeFen no longer returns them.
+    ''' </summary>
+    Public Sub ConfirmaEnvio(notificacoes As List(Of InformeNotificacaoModel))
+        Dim cmd As New Command With {
+            .ActiveConnection = _DBConexao,
+            .CommandText = "UPDATE DORMEFEN_INFORME_NOTIFICA SET ipnEnviado = 1 WHERE ipnIdLote = ? AND ipnIdParcela = ?"}
+        For Each notificacao In notificacoes
+            cmd.Execute(, New Object() {notificacao.IdLote, notificacao.IdParcela})
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Status 0 is the value SalvaInforme writes for new details.
     ''' </summary>
     Public Function ExistemParcelasNaoProcessadas(IdLote As Object) As Boolean
